@@ -124,6 +124,10 @@ Friend Class TdsSession
             Dim Settings As New MySqlConnectionStringBuilder(m_MariaDb) With {.UserID = User, .Password = Password, .AllowUserVariables = True}
             m_Db = New MySqlConnection(Settings.ConnectionString)
             m_Db.Open()
+            ' SQL Server pads a char(n) value with spaces to its full length when it reads it back.
+            Using Command As New MySqlCommand("SET SESSION sql_mode = CONCAT(@@sql_mode, ',PAD_CHAR_TO_FULL_LENGTH')", m_Db)
+                Command.ExecuteNonQuery()
+            End Using
         Catch ex As MySqlException
             Out.ErrorToken(18456, 14, "Login failed for user '" & User & "'. " & ex.Message)
             Out.Done(&HFD, TdsWriter.DoneError, 0, 0)
