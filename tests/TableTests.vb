@@ -77,4 +77,47 @@ Public Class TableTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NavigatorBarButtonPermission_ReadsBackThroughTheNestedGroups()
+        UseStandIn()
+        Using Db = Database()
+            Dim Main As New tNavigatorGroup With {.NavigatorGroupCode = "MAIN"}
+            Dim Button As New tNavigatorBarButton With {.ButtonName = "Schedules",
+                .tNavigatorGroup = New tNavigatorGroup With {.NavigatorGroupCode = "PLAN", .tNavigatorGroup = Main}}
+            Dim Group As New UserGroup With {.GroupName = "Planners", .CompanyCode = Company}
+            Group.AllowUseNavigatorBarButtons.Add(New AllowUseNavigatorBarButton With {.tNavigatorBarButton = Button})
+            Db.GetTable(Of UserGroup)().InsertOnSubmit(Group)
+            Db.SubmitChanges()
+        End Using
+        Using Db = Database()
+            Dim Button = Db.GetTable(Of tNavigatorBarButton)().Single(Function(b) b.ButtonName = "Schedules")
+            Assert.Equal("MAIN     ", Button.tNavigatorGroup.tNavigatorGroup.NavigatorGroupCode)
+            Assert.Same(Button.tNavigatorGroup, Button.tNavigatorGroup.tNavigatorGroup.tNavigatorGroups.Single())
+            Assert.Equal("Planners", Button.AllowUseNavigatorBarButtons.Single().UserGroup.GroupName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProcessSelection_UpdatedThroughTheContext_ReadsBackTheNewValues()
+        UseStandIn()
+        Dim AutoID As Long
+        Using Db = Database()
+            Dim Selection As New ProcessSelection With {.ProcessCode = "A", .ProcessName = "Claims", .C1 = -2, .CAVG = 1.25D, .CompanyCode = Company}
+            Db.GetTable(Of ProcessSelection)().InsertOnSubmit(Selection)
+            Db.SubmitChanges()
+            Selection.BAVG = 3.5D
+            Selection.Result = "Chosen"
+            Db.SubmitChanges()
+            AutoID = Selection.AutoID
+        End Using
+        Using Db = Database()
+            Dim Selection = Db.GetTable(Of ProcessSelection)().Single(Function(s) s.AutoID = AutoID)
+            Assert.Equal("A ", Selection.ProcessCode)
+            Assert.Equal(CShort(-2), Selection.C1)
+            Assert.Equal(1.25D, Selection.CAVG.Value)
+            Assert.Equal(3.5D, Selection.BAVG.Value)
+            Assert.Equal("Chosen", Selection.Result)
+        End Using
+    End Sub
+
 End Class
