@@ -41,7 +41,7 @@ Friend Class TdsSession
                     Case Else : Throw New NotSupportedException("TDS message type 0x" & Type.ToString("X2") & " is not supported by the stand-in.")
                 End Select
             Loop
-        Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is SocketException OrElse TypeOf ex Is EndOfStreamException
+        Catch ex As IOException
             ' The client went away.
         Catch ex As Exception
             Console.Error.WriteLine("SqlServer stand-in: " & ex.ToString())
