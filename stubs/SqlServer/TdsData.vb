@@ -19,7 +19,7 @@ Friend Class TdsReader
     End Property
 
     Public Function ReadBytes(Count As Integer) As Byte()
-        Dim Result = m_Data.Skip(Position).Take(Count).ToArray()
+        Dim Result = New ArraySegment(Of Byte)(m_Data, Position, Count).ToArray()
         Position += Count
         Return Result
     End Function
