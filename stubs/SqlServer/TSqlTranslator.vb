@@ -239,7 +239,7 @@ Public Module TSqlTranslator
                         Size = Sql.Substring(FollowingAt, Closing - FollowingAt + 1)
                         i = Closing + 1
                     End If
-                    Out.Append(If(Upper = "IDENTITY", "AUTO_INCREMENT", ColumnType(Upper, Size)))
+                    Out.Append(ColumnType(Upper, Size))
                 Else
                     Out.Append(Word)
                 End If
