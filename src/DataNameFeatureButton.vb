@@ -149,7 +149,7 @@ Public Class tFeatureGroup
 				Else
 					Me._UnderGroupCode = Nothing
 				End If
-				Me.SendPropertyChanged("tFeatureGroup")
+				Me.SendPropertyChanged("t")
 			End If
 		End Set
 	End Property

@@ -320,7 +320,7 @@ Public Module Helper
                 End If
             End Try
         Catch ex As Exception
-            Return Nothing
+            Throw New Exception("Get Profile Error: " & ex.Message)
         End Try
     End Function
     Public Function WS_GetExpriedDay(ConnectionString As String, ApplicationName As String, CompanyCode As String) As Integer
