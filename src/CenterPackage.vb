@@ -4,9 +4,6 @@ Imports System.ComponentModel
 Imports System.Data.Linq.Mapping
 Imports System.Data.Linq
 
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
 ''' <summary>
 ''' Maps one deployed package in dbo.CenterPackages. Its daily, monthly and queued runs hang off it
 ''' through three EntitySets keyed on PackageAutoID.
@@ -242,6 +239,3 @@ Public Class CenterPackage
     End Sub
 
 End Class
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths

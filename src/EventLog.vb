@@ -4,9 +4,6 @@ Imports System.ComponentModel
 Imports System.Data.Linq.Mapping
 Imports System.Data.Linq
 
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
 ''' <summary>
 ''' Maps one application event in dbo.EventLogs. Only AutoID and CompanyCode are NOT NULL; every
 ''' other column may be left Nothing and is stored as NULL.
@@ -196,6 +193,3 @@ Public Class EventLog
     End Sub
 
 End Class
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths

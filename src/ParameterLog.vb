@@ -4,9 +4,6 @@ Imports System.ComponentModel
 Imports System.Data.Linq.Mapping
 Imports System.Data.Linq
 
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
-#Disable Warning BC42105 ' Function doesn't return a value on all code paths
 ''' <summary>
 ''' Maps one row of dbo.ParameterLogs. Each setter raises PropertyChanging before and
 ''' PropertyChanged after a real change, so a LINQ to SQL DataContext can track edits.
@@ -177,6 +174,3 @@ Public Class ParameterLog
     End Sub
 
 End Class
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths

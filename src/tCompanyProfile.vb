@@ -26,7 +26,7 @@ Public Class tCompanyProfile
     Private _ExpiryDate As Date
 #End Region
 
-#Region "Constuctor"
+#Region "Constructor"
 
     Public Sub New()
         MyBase.New()
