@@ -119,7 +119,7 @@ Public Class tFeatureGroup
 	End Property
 
 	<Association(Name:="tFeatureGroup_tFeatureGroup", Storage:="_tFeatureGroup", ThisKey:="UnderGroupCode", OtherKey:="FeatureGroupCode", IsForeignKey:=true)> _
-	Public Property t() As tFeatureGroup
+	Public Property tFeatureGroup() As tFeatureGroup
 		Get
 			Return Me._tFeatureGroup.Entity
 		End Get
@@ -149,7 +149,7 @@ Public Class tFeatureGroup
 				Else
 					Me._UnderGroupCode = Nothing
 				End If
-				Me.SendPropertyChanged("t")
+				Me.SendPropertyChanged("tFeatureGroup")
 			End If
 		End Set
 	End Property
@@ -175,12 +175,12 @@ Public Class tFeatureGroup
         ' The parent reports a change before the child's link moves, so listeners on the parent
         ' see it first.
         Me.SendPropertyChanging
-        entity.t = Me
+        entity.tFeatureGroup = Me
     End Sub
 
     Private Sub detach_tFeatureGroups(ByVal entity As tFeatureGroup)
         Me.SendPropertyChanging
-        entity.t = Nothing
+        entity.tFeatureGroup = Nothing
     End Sub
 
     Private Sub attach_tFeatures(ByVal entity As tFeature)
