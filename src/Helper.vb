@@ -88,8 +88,7 @@ Public Module Helper
         Try
             Dim conStr As String = GetConnectionString(ApplicationName)
             Using db As New DataClassesDataContext(conStr)
-                Dim ServerDate = db.ExecuteQuery(Of DateTime)("SELECT GETDATE()").FirstOrDefault
-                Return ServerDate
+                Return db.ExecuteQuery(Of DateTime)("SELECT GETDATE()").FirstOrDefault
             End Using
         Catch ex As Exception
             Throw New Exception("Get Server DateTime Error: " & ex.Message)
@@ -352,8 +351,7 @@ Public Module Helper
     Public Function WS_GetServerDateTime(ConnectionString As String, ApplicationName As String) As DateTime
         Try
             Using db As New DataClassesDataContext(ConnectionString)
-                Dim ServerDate = db.ExecuteQuery(Of DateTime)("SELECT GETDATE()").FirstOrDefault
-                Return ServerDate
+                Return db.ExecuteQuery(Of DateTime)("SELECT GETDATE()").FirstOrDefault
             End Using
 
         Catch ex As Exception

@@ -24,8 +24,8 @@ Public Class tNavigatorGroup
 
     Public Sub New()
         MyBase.New()
-        Me._tNavigatorBarButtons = New EntitySet(Of tNavigatorBarButton)(New Action(Of tNavigatorBarButton)(AddressOf Me.attach_tNavigatorBarButtons), New Action(Of tNavigatorBarButton)(AddressOf Me.detach_tNavigatorBarButtons))
-        Me._tNavigatorGroups = New EntitySet(Of tNavigatorGroup)(New Action(Of tNavigatorGroup)(AddressOf Me.attach_tNavigatorGroups), New Action(Of tNavigatorGroup)(AddressOf Me.detach_tNavigatorGroups))
+        Me._tNavigatorBarButtons = New EntitySet(Of tNavigatorBarButton)(AddressOf Me.attach_tNavigatorBarButtons, AddressOf Me.detach_tNavigatorBarButtons)
+        Me._tNavigatorGroups = New EntitySet(Of tNavigatorGroup)(AddressOf Me.attach_tNavigatorGroups, AddressOf Me.detach_tNavigatorGroups)
         Me._tNavigatorGroup = Nothing
     End Sub
 
